@@ -213,7 +213,7 @@ Partial Public Class MainForm
                 ' begins.
                 ConfigureChartAxes()
                 UpdateChartSeries()
-                Chart_polling.Start()
+                Timer_Chart.Start()
             Else
                 Dim result As DialogResult = MessageBox.Show("Cannpt Find Avaiable COM Port, please connect serial cable to the Power supply")     '彈出視窗
             End If

@@ -15,14 +15,14 @@ Partial Public Class MainForm
         ' Close() has just run, so this branch also runs when the port was already closed. Each
         ' click unlocks the port settings and stops both timers.
         If (Not serialPort1.IsOpen) Then
-            COM_select.Enabled = True
+            ComboBox_PortName.Enabled = True
             BAUDRATE_select.Enabled = True
             FILTER_select.Enabled = True
             Me.PIC_MAIN.Image = Image.FromFile(My.Resources.PATHPIC & My.Resources.BMP_LORMENEX_SH_MAINSCREEN)
             Me.TL_STATS.Text = My.Resources.STRING_CLOSE_TERMINAL
 
-            Timer1.Stop()
-            Timer2.Stop()
+            TMR_Get_RGB_Intensity.Stop()
+            Timer_Chart.Stop()
 
         End If
     End Sub

@@ -10,19 +10,19 @@ Partial Public Class MainForm
     Friend WithEvents BT_Enter As Button
     Friend WithEvents ListView_Module As ListView
     Friend WithEvents _Label_Amphere As Label
-    Friend WithEvents Label1 As Label
+    Friend WithEvents TB_InstrumentInfo As Label
     Friend WithEvents _Label_RECORD As Label
     Friend WithEvents CheckBox_FILE_SAVE As CheckBox
     Friend WithEvents Bt_Find_COM As Button
-    Friend WithEvents PictureBox_PORT_STATUS As PictureBox
+    Friend WithEvents LED_PictureBox_OFF As PictureBox
     Friend WithEvents Bt_COM_CLOSE As Button
     Friend WithEvents Bt_COM_OPEN As Button
-    Friend WithEvents ComboBox_COMLIST As ComboBox
+    Friend WithEvents ComboBox_PortName As ComboBox
     Private WithEvents Chart1 As DataVisualization.Charting.Chart
     Friend WithEvents Label19 As Label
     Friend WithEvents BT_TIME_INC As Button
     Friend WithEvents BT_TIME_DEC As Button
-    Friend WithEvents _LB_TIME_INTERVAL As Label
+    Friend WithEvents TB_TIME_MARK As Label
     Friend WithEvents BT_TIME_DEC_FAST As Button
     Friend WithEvents BT_TIME_INC_FAST As Button
     ''' <summary>
@@ -30,14 +30,18 @@ Partial Public Class MainForm
     ''' must be marshalled back through Invoke.
     ''' </summary>
     Friend WithEvents SerialPort1 As IO.Ports.SerialPort
-    Friend WithEvents Timer_Timeout As Timer
+    Friend WithEvents TMR_Get_RGB_Intensity As Timer
     Friend WithEvents Timer_Chart As Timer
-    Friend WithEvents PictureBox29 As PictureBox
+    Friend WithEvents PIC_MAIN As PictureBox
     Friend WithEvents LogoBox As PictureBox
-    Friend WithEvents Label2 As Label
+    Friend WithEvents TL_STATS As Label
     Friend WithEvents Label3 As Label
     Friend WithEvents Label4 As Label
-    Friend WithEvents _Label_Selected_Model As Label
+    Friend WithEvents LB_Model_Show As Label
+    Friend WithEvents Bt_PowerOn As Button
+    Friend WithEvents Bt_PowerOff As Button
+    Friend WithEvents BAUDRATE_select As ComboBox
+    Friend WithEvents FILTER_select As ComboBox
 
     ''' <summary>
     ''' Having no parameters, this can wrap a refresh routine passed to Control.Invoke or

@@ -12,6 +12,21 @@ Partial Public Class MainForm
     Private Const StepFirst As Byte = 1
     Private Const StepSecond As Byte = 2
     Private Const StepThird As Byte = 3
+    Private Const previous_model As Integer = 0
+    Private Const lateset_model As Integer = 1
+    Private Const MyStr_Empty As String = ""
+    ' Seconds that the time buttons add or take away: single steps stay within MIN_TIME_VALUE to
+    ' MAX_TIME_VALUE, fast steps within the _BIG limits.
+    Private Const INCREMENT_TIME_SEC As Short = 5
+    Private Const MIN_TIME_VALUE As Short = 0
+    Private Const MAX_TIME_VALUE As Short = 60
+    Private Const INCREMENT_TIME_SEC_BIG As Short = 60
+    Private Const MIN_TIME_VALUE_BIG As Short = 0
+    Private Const MAX_TIME_VALUE_BIG As Short = 600
+    Private Const MAX_TIME_VALUE_COUNT As Integer = MAX_TIME_VALUE \ INCREMENT_TIME_SEC
+    ' Row counts of the two module tables, read from modules.csv.
+    Dim PT_TOTAL_NUM As Integer
+    Dim LATESET_PT_TOTAL_NUM As Integer
     Dim _portStatusCode As Byte
     Dim _selectedChannel As Integer
     Dim _recordThread As Threading.Thread
@@ -62,7 +77,6 @@ Partial Public Class MainForm
     Friend WithEvents _buttonComOpen As Button
     Friend WithEvents _comPortComboBox As ComboBox
     Friend WithEvents _ampereChart As DataVisualization.Charting.Chart
-    Friend WithEvents _label19 As Label
     Friend WithEvents _buttonTimeInc As Button
     Friend WithEvents _buttonTimeDec As Button
     Friend WithEvents _labelTimeInterval As Label
@@ -80,9 +94,46 @@ Partial Public Class MainForm
     Friend WithEvents _timeoutTimer As Timer
     Friend WithEvents _chartTimer As Timer
     Friend WithEvents _decorPictureBox As PictureBox
-    Friend WithEvents _logoBox As PictureBox
     Friend WithEvents _detailLabel As Label
-    Friend WithEvents _label3 As Label
-    Friend WithEvents _label4 As Label
     Friend WithEvents _labelSelectedModel As Label
+
+    Private Sub InitializeComponent()
+        _componentContainer = New System.ComponentModel.Container()
+        ComboBox_Model = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Bounds = New Rectangle(10, 10, 200, 24)}
+        ComboBox_Model.Items.AddRange({"SW3", "PD150x", "PD150x-30", "BD150x-02(D65)", "BD150x-02(D75)", "BD150x-05(D75)", "PD150x-02", "PD150x-05"})
+        BT_Enter = New Button With {.Text = "Enter", .Bounds = New Rectangle(220, 10, 80, 24)}
+        LB_Model_Show = New Label With {.Bounds = New Rectangle(310, 14, 200, 20)}
+        TB_InstrumentInfo = New Label With {.Text = "Click the LED button to start", .Visible = False, .Bounds = New Rectangle(520, 14, 270, 20)}
+        ComboBox_PortName = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Bounds = New Rectangle(10, 44, 120, 24)}
+        BAUDRATE_select = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Bounds = New Rectangle(140, 44, 90, 24)}
+        FILTER_select = New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Bounds = New Rectangle(240, 44, 90, 24)}
+        Bt_Find_COM = New Button With {.Text = "Find COM", .Bounds = New Rectangle(340, 44, 80, 24)}
+        LED_PictureBox_OFF = New PictureBox With {.Image = My.Resources.ResourceManager.GetObject("Green_Round_Empty"), .Bounds = New Rectangle(430, 44, 24, 24)}
+        Bt_COM_OPEN = New Button With {.Text = "LED", .Bounds = New Rectangle(460, 44, 60, 24)}
+        Bt_COM_CLOSE = New Button With {.Text = "Close", .Bounds = New Rectangle(530, 44, 60, 24)}
+        Bt_PowerOn = New Button With {.Text = "Power On", .Enabled = False, .Bounds = New Rectangle(600, 44, 90, 24)}
+        Bt_PowerOff = New Button With {.Text = "Power Off", .Enabled = False, .Bounds = New Rectangle(700, 44, 90, 24)}
+        BT_TIME_DEC_FAST = New Button With {.Text = "<<", .Bounds = New Rectangle(10, 78, 40, 24)}
+        BT_TIME_DEC = New Button With {.Text = "<", .Bounds = New Rectangle(55, 78, 40, 24)}
+        TB_TIME_MARK = New Label With {.Text = "0", .TextAlign = ContentAlignment.MiddleCenter, .Bounds = New Rectangle(100, 78, 50, 24)}
+        BT_TIME_INC = New Button With {.Text = ">", .Bounds = New Rectangle(155, 78, 40, 24)}
+        BT_TIME_INC_FAST = New Button With {.Text = ">>", .Bounds = New Rectangle(200, 78, 40, 24)}
+        CheckBox_FILE_SAVE = New CheckBox With {.Text = "File Save", .Bounds = New Rectangle(260, 78, 90, 24)}
+        TL_STATS = New Label With {.Bounds = New Rectangle(360, 82, 430, 20)}
+        ListView_Module = New ListView With {.View = View.Details, .OwnerDraw = True, .FullRowSelect = True, .Bounds = New Rectangle(10, 110, 380, 400)}
+        ListView_Module.Columns.Add("No.", 90)
+        ListView_Module.Columns.Add("Serial Number", 150)
+        ListView_Module.Columns.Add("Stage", 120)
+        Chart1 = New DataVisualization.Charting.Chart With {.BackColor = Color.White, .Bounds = New Rectangle(400, 110, 390, 300)}
+        Chart1.ChartAreas.Add(New DataVisualization.Charting.ChartArea())
+        Chart1.Series.Add(New DataVisualization.Charting.Series())
+        PIC_MAIN = New PictureBox With {.Bounds = New Rectangle(400, 420, 160, 90)}
+        SerialPort1 = New IO.Ports.SerialPort(_componentContainer)
+        TMR_Get_RGB_Intensity = New Timer(_componentContainer)
+        Timer_Chart = New Timer(_componentContainer)
+        Controls.AddRange({ComboBox_Model, BT_Enter, LB_Model_Show, TB_InstrumentInfo, ComboBox_PortName, BAUDRATE_select, FILTER_select, Bt_Find_COM, LED_PictureBox_OFF, Bt_COM_OPEN, Bt_COM_CLOSE, Bt_PowerOn, Bt_PowerOff,
+                           BT_TIME_DEC_FAST, BT_TIME_DEC, TB_TIME_MARK, BT_TIME_INC, BT_TIME_INC_FAST, CheckBox_FILE_SAVE, TL_STATS, ListView_Module, Chart1, PIC_MAIN})
+        ClientSize = New Size(800, 520)
+        Text = "WCM Utility"
+    End Sub
 End Class
