@@ -71,17 +71,17 @@ Partial Public Class MainForm
             For i As Integer = 1 To PT_TOTAL_NUM
                 listView1 = New ListViewItem(MyStr_Empty + Format(i, previous_model).PadLeft(7, "0").ToString())
                 ListView_Module.Items.Add(listView1)
-                ListView_Module.Items(i).SubItems.Add(_firstColumnValues(i).ToString())                  '秀出 SerialNumber
-                ListView_Module.Items(i).SubItems.Add(_firstTable(_selectedChannel, i).ToString())                    ' 秀出Module 階段資料
+                ListView_Module.Items(i - 1).SubItems.Add(_firstColumnValues(i).ToString())                  '秀出 SerialNumber
+                ListView_Module.Items(i - 1).SubItems.Add(_firstTable(_selectedChannel, i).ToString())                    ' 秀出Module 階段資料
             Next
         ElseIf version = lateset_model Then                                                                                'New版本
             For j As Integer = 1 To LATESET_PT_TOTAL_NUM
                 listView1 = New ListViewItem(MyStr_Empty + Format(j, previous_model).PadLeft(8, "0").ToString())
                 ListView_Module.Items.Add(listView1)
-                ListView_Module.Items(j).SubItems.Add(_comPortNames(j).ToString())
-                ' The newer table's first index is the channel minus 3, so channel 3 maps to row 0
+                ListView_Module.Items(j - 1).SubItems.Add(_comPortNames(j).ToString())
+                ' The newer table's first index is the channel minus 2, so channel 2 maps to row 0
                 ' of _recordTable.
-                ListView_Module.Items(j).SubItems.Add(_recordTable(_selectedChannel - 3, j).ToString())
+                ListView_Module.Items(j - 1).SubItems.Add(_recordTable(_selectedChannel - 2, j).ToString())
             Next
         End If
     End Sub

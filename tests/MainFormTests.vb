@@ -56,4 +56,27 @@ Public Class MainFormTests
         End Using
     End Sub
 
+    Private Shared Function TableRows(form As MainForm, model As Integer) As String()
+        form.ComboBox_Model.SelectedIndex = model
+        Return form.ListView_Module.Items.Cast(Of ListViewItem)().Select(Function(row) String.Join(" ", row.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(cell) cell.Text))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ChoosingAModelListsItsRows()
+        Using form = Shown()
+            Assert.Equal({"0000001 A0001 DVT", "0000002 A0002 PVT", "0000003 A0003 MP"}, TableRows(form, 1))
+            Assert.Equal({"00000001 B0001 MP", "00000002 B0002 ES", "00000003 B0003 QS", "00000004 B0004 EVT"}, TableRows(form, 5))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ModelsSplitBetweenTheOlderAndNewerTable()
+        Using form = Shown()
+            Assert.Equal("0000001 A0001 EVT", TableRows(form, 0)(0))
+            Assert.Equal("00000001 B0001 EVT", TableRows(form, 2)(0))
+            Assert.Equal("00000001 B0001 DVT", TableRows(form, 3)(0))
+            Assert.Equal("00000001 B0001 QS", TableRows(form, 7)(0))
+        End Using
+    End Sub
+
 End Class
