@@ -28,7 +28,7 @@ Partial Public Class MainForm
     End Sub
 
 
-    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs)
+    Private Sub HandleFormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         If (_isLogging) Then
             ' Errors from Close() are swallowed so that closing still goes on to abort the thread
             ' and close the port.
@@ -38,7 +38,7 @@ Partial Public Class MainForm
             Catch ex As Exception
             End Try
         End If
-        _recordThread.Abort()
+        _recordThread?.Abort()
         serialPort1.Close()
     End Sub
 

@@ -79,4 +79,114 @@ Public Class MainFormTests
         End Using
     End Sub
 
+    ''' <summary>Clicks the button, closes the message box that the click shows and returns its text.</summary>
+    Private Shared Function MessageOf(button As Button) As String
+        Dim text As String = Nothing
+        Using closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub()
+                                        Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Modal)
+                                        If box Is Nothing Then Return
+                                        ' Mono's message box draws its text itself and keeps it in this field.
+                                        text = CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box))
+                                        box.Close()
+                                    End Sub
+            closer.Start()
+            button.PerformClick()
+        End Using
+        Return text
+    End Function
+
+    Private Const StandInPort = "/dev/ttyUSB0"
+
+    ''' <summary>Chooses a model, lists the ports with Enter and opens the stand-in port with the LED button.</summary>
+    Private Shared Function WithPortOpen() As MainForm
+        Dim form = Shown()
+        form.ComboBox_Model.SelectedIndex = 0
+        form.BT_Enter.PerformClick()
+        form.ComboBox_PortName.SelectedItem = StandInPort
+        form.Bt_COM_OPEN.PerformClick()
+        Return form
+    End Function
+
+    Private Shared Function LedColor(form As MainForm) As Integer
+        Return CType(form.LED_PictureBox_OFF.Image, Bitmap).GetPixel(0, 0).ToArgb()
+    End Function
+
+    Private Shared Sub AssertChartReset(form As MainForm, since As Date)
+        Dim chart = form.Controls.OfType(Of DataVisualization.Charting.Chart)().Single()
+        Dim axis = chart.ChartAreas(0).AxisX
+        Assert.InRange(axis.Minimum, since.ToOADate(), Now.ToOADate())
+        Assert.Equal(8.0, (Date.FromOADate(axis.Maximum) - Date.FromOADate(axis.Minimum)).TotalSeconds, 1)
+        Assert.Equal(22.0, chart.Series(0).Points.Single().Value)
+    End Sub
+
+    <Fact>
+    Public Sub EnterShowsTheModelListsThePortsAndResetsTheChart()
+        Using form = Shown()
+            form.BT_Enter.PerformClick()
+            Assert.Equal("WCM Utility (Model is not selected)", form.Text)
+            form.ComboBox_Model.SelectedIndex = 3
+            Dim since = Now
+            form.BT_Enter.PerformClick()
+            Assert.Equal("BD150x-02(D65)", form.LB_Model_Show.Text)
+            Assert.Contains(StandInPort, form.ComboBox_PortName.Items.Cast(Of String)())
+            Assert.Equal(0, form.ComboBox_PortName.SelectedIndex)
+            Assert.True(form.TB_InstrumentInfo.Visible)
+            AssertChartReset(form, since)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedOpensTheSelectedPortAndStartsPolling()
+        Dim since = Now
+        Using form = WithPortOpen()
+            Assert.True(form.SerialPort1.IsOpen)
+            Assert.True(form.Bt_Find_COM.Enabled And form.Bt_PowerOn.Enabled And form.Bt_PowerOff.Enabled)
+            Assert.Equal(Color.Red.ToArgb(), LedColor(form))
+            Assert.Equal(300, form.TMR_Get_RGB_Intensity.Interval)
+            Assert.True(form.TMR_Get_RGB_Intensity.Enabled And form.Timer_Chart.Enabled)
+            AssertChartReset(form, since)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LedWithNoPortShowsItsMessage()
+        Using form = Shown()
+            Assert.Equal("Cannpt Find Avaiable COM Port, please connect serial cable to the Power supply", MessageOf(form.Bt_COM_OPEN))
+            Assert.False(form.SerialPort1.IsOpen)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FindComClosesThePortAndListsThePortsAgain()
+        Using form = WithPortOpen()
+            Assert.Equal("Please Click LED Button to Start", MessageOf(form.Bt_Find_COM))
+            Assert.False(form.SerialPort1.IsOpen)
+            Assert.Equal(Color.White.ToArgb(), LedColor(form))
+            Assert.Equal(IO.Ports.SerialPort.GetPortNames(), form.ComboBox_PortName.Items.Cast(Of String)())
+            Assert.Equal(0, form.ComboBox_PortName.SelectedIndex)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CloseButtonClosesThePortAndStopsTheTimers()
+        Using form = WithPortOpen()
+            form.BAUDRATE_select.Enabled = False
+            form.Bt_COM_CLOSE.PerformClick()
+            Assert.False(form.SerialPort1.IsOpen)
+            Assert.True(form.BAUDRATE_select.Enabled)
+            Assert.NotNull(form.PIC_MAIN.Image)
+            Assert.Equal("COM port closed", form.TL_STATS.Text)
+            Assert.False(form.TMR_Get_RGB_Intensity.Enabled Or form.Timer_Chart.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTheWindowClosesThePort()
+        Using form = WithPortOpen()
+            form.Close()
+            Assert.False(form.SerialPort1.IsOpen)
+        End Using
+    End Sub
+
 End Class
