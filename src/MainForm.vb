@@ -101,22 +101,22 @@ Partial Public Class MainForm
         InitializeComponent()
         ' modules.csv, beside the program: a header, then per row its table (previous_model or
         ' lateset_model), its serial number and the stage value of each model that reads that table.
-        Dim rows = File.ReadAllLines("modules.csv").Skip(1).Select(Function(line) line.Split(","c))
+        Dim rows = File.ReadAllLines("modules.csv").Skip(1).Select(Function(line) line.Split(","c)).ToArray()
         Dim oldRows = rows.Where(Function(r) r(0) = previous_model).ToArray()
         Dim newRows = rows.Where(Function(r) r(0) = lateset_model).ToArray()
         PT_TOTAL_NUM = oldRows.Length
         LATESET_PT_TOTAL_NUM = newRows.Length
-        ReDim _firstColumnValues(PT_TOTAL_NUM), _firstTable(1, PT_TOTAL_NUM), _comPortNames(LATESET_PT_TOTAL_NUM), _recordTable(5, LATESET_PT_TOTAL_NUM)
-        For i = 1 To PT_TOTAL_NUM
-            _firstColumnValues(i) = oldRows(i - 1)(1)
-            For model = 0 To 1
-                _firstTable(model, i) = oldRows(i - 1)(model + 2)
-            Next
-        Next
-        For j = 1 To LATESET_PT_TOTAL_NUM
-            _comPortNames(j) = newRows(j - 1)(1)
-            For model = 0 To 5
-                _recordTable(model, j) = newRows(j - 1)(model + 2)
+        ReadTable(oldRows, 2, _firstColumnValues, _firstTable)
+        ReadTable(newRows, 6, _comPortNames, _recordTable)
+    End Sub
+
+    ''' <summary>Fills serials(i) and stages(model, i) from table row i, counted from 1.</summary>
+    Private Shared Sub ReadTable(rows As String()(), models As Integer, ByRef serials As String(), ByRef stages As String(,))
+        ReDim serials(rows.Length), stages(models - 1, rows.Length)
+        For i = 1 To rows.Length
+            serials(i) = rows(i - 1)(1)
+            For model = 0 To models - 1
+                stages(model, i) = rows(i - 1)(model + 2)
             Next
         Next
     End Sub
