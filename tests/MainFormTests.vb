@@ -104,7 +104,7 @@ Public Class MainFormTests
         form.ComboBox_Model.SelectedIndex = 0
         form.BT_Enter.PerformClick()
         form.ComboBox_PortName.SelectedItem = StandInPort
-        form.Bt_COM_OPEN.PerformClick()
+        Assert.Null(MessageOf(form.Bt_COM_OPEN))
         Return form
     End Function
 
