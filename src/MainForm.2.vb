@@ -133,6 +133,7 @@ Partial Public Class MainForm
                 ' registered, not only ports that answer.
                 Dim ArrayComPortsNames() As String = IO.Ports.SerialPort.GetPortNames()                                                '取名稱為上述模式系統內存在的串口   GetPortNames()顯示連接到Pc的所有串口
                 Dim PortIndex As Integer = 0                                                                                           '索引值 顯示第x的串口
+                ComboBox_PortName.Items.Clear()
                 Do Until PortIndex = ArrayComPortsNames.Length                                                                            '迴圈 終止步驟
                     ComPort = ArrayComPortsNames(PortIndex)
                     ComboBox_PortName.Items.Add(CType(ComPort, String))                                                                 '設定下拉選項到串口欄位

@@ -18,6 +18,7 @@ Partial Public Class MainForm
             ComboBox_PortName.Enabled = True
             BAUDRATE_select.Enabled = True
             FILTER_select.Enabled = True
+            Me.PIC_MAIN.Image?.Dispose()
             Me.PIC_MAIN.Image = Image.FromFile(My.Resources.PATHPIC & My.Resources.BMP_LORMENEX_SH_MAINSCREEN)
             Me.TL_STATS.Text = My.Resources.STRING_CLOSE_TERMINAL
 
