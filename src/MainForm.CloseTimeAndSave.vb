@@ -8,7 +8,7 @@ Partial Public Class MainForm
 
     'Required by the Windows Form Designer
 
-    Private Sub ToggleConnection(sender As Object, e As EventArgs) Handles Bt_COM_CLOSE.Click
+    Private Sub OnCloseClicked(sender As Object, e As EventArgs) Handles Bt_COM_CLOSE.Click
         If (serialPort1.IsOpen) Then
             serialPort1.Close()
         End If
@@ -79,7 +79,7 @@ Partial Public Class MainForm
         TB_TIME_MARK.Text = _counterValue
     End Sub
 
-    Private Sub WriteLogEntry(sender As Object, e As EventArgs) Handles CheckBox_FILE_SAVE.CheckedChanged
+    Private Sub OnFileSaveChanged(sender As Object, e As EventArgs) Handles CheckBox_FILE_SAVE.CheckedChanged
         ' 1 is CheckState.Checked. Unchecked and Indeterminate both fall through to set
         ' _pendingState.
         If (CheckBox_FILE_SAVE.CheckState = 1) Then

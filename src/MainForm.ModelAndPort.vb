@@ -71,17 +71,17 @@ Partial Public Class MainForm
             For i As Integer = 1 To PT_TOTAL_NUM
                 listView1 = New ListViewItem(MyStr_Empty + Format(i, previous_model).PadLeft(7, "0").ToString())
                 ListView_Module.Items.Add(listView1)
-                ListView_Module.Items(i - 1).SubItems.Add(_firstColumnValues(i).ToString())                  '秀出 SerialNumber
-                ListView_Module.Items(i - 1).SubItems.Add(_firstTable(_selectedChannel, i).ToString())                    ' 秀出Module 階段資料
+                ListView_Module.Items(i - 1).SubItems.Add(_previousSerialNumbers(i).ToString())                  '秀出 SerialNumber
+                ListView_Module.Items(i - 1).SubItems.Add(_previousStages(_selectedChannel, i).ToString())                    ' 秀出Module 階段資料
             Next
         ElseIf version = lateset_model Then                                                                                'New版本
             For j As Integer = 1 To LATESET_PT_TOTAL_NUM
                 listView1 = New ListViewItem(MyStr_Empty + Format(j, previous_model).PadLeft(8, "0").ToString())
                 ListView_Module.Items.Add(listView1)
-                ListView_Module.Items(j - 1).SubItems.Add(_comPortNames(j).ToString())
+                ListView_Module.Items(j - 1).SubItems.Add(_latestSerialNumbers(j).ToString())
                 ' The newer table's first index is the channel minus 2, so channel 2 maps to row 0
-                ' of _recordTable.
-                ListView_Module.Items(j - 1).SubItems.Add(_recordTable(_selectedChannel - 2, j).ToString())
+                ' of _latestStages.
+                ListView_Module.Items(j - 1).SubItems.Add(_latestStages(_selectedChannel - 2, j).ToString())
             Next
         End If
     End Sub
@@ -102,7 +102,7 @@ Partial Public Class MainForm
     End Sub
 
     '按鈕 Enter 負責判斷所選的Model 並掃描串口
-    Private Sub OnModeChanged(sender As Object, e As EventArgs) Handles BT_Enter.Click
+    Private Sub OnEnterClicked(sender As Object, e As EventArgs) Handles BT_Enter.Click
         Dim modelSelected = True
         Select Case ComboBox_Model.SelectedIndex
             Case 0                                                                                                       'SW3

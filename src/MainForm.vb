@@ -32,10 +32,10 @@ Partial Public Class MainForm
     Dim _recordThread As Threading.Thread
     Dim _comPortName As String
     Dim _ampereValue As Decimal
-    Dim _firstColumnValues As String()
-    Dim _comPortNames As String()
-    Dim _firstTable As String(,)
-    Dim _recordTable As String(,)
+    Dim _previousSerialNumbers As String()
+    Dim _latestSerialNumbers As String()
+    Dim _previousStages As String(,)
+    Dim _latestStages As String(,)
     ''' <summary>
     ''' UShort holds 0 to 65535; with VB's default overflow checking, incrementing past 65535 throws
     ''' instead of wrapping to 0.
@@ -106,8 +106,8 @@ Partial Public Class MainForm
         Dim newRows = rows.Where(Function(r) r(0) = lateset_model).ToArray()
         PT_TOTAL_NUM = oldRows.Length
         LATESET_PT_TOTAL_NUM = newRows.Length
-        ReadTable(oldRows, 2, _firstColumnValues, _firstTable)
-        ReadTable(newRows, 6, _comPortNames, _recordTable)
+        ReadTable(oldRows, 2, _previousSerialNumbers, _previousStages)
+        ReadTable(newRows, 6, _latestSerialNumbers, _latestStages)
     End Sub
 
     ''' <summary>Fills serials(i) and stages(model, i) from table row i, counted from 1.</summary>
