@@ -80,9 +80,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnFileSaveChanged(sender As Object, e As EventArgs) Handles CheckBox_FILE_SAVE.CheckedChanged
-        ' 1 is CheckState.Checked. Unchecked and Indeterminate both fall through to set
-        ' _pendingState.
-        If (CheckBox_FILE_SAVE.CheckState = 1) Then
+        ' Unchecked and Indeterminate both fall through to set _pendingState.
+        If (CheckBox_FILE_SAVE.CheckState = CheckState.Checked) Then
             ' Date.Now is read separately for each part, so the parts can straddle a second or day
             ' boundary.
             _fileName = _operatorName & Format(Date.Now, My.Resources.STRING_DATE) & Format(Date.Now.Hour, "") & Format(Date.Now.Minute, "") & Format(Date.Now.Second, "") & My.Resources.STRING_FILE_NAME_EXT

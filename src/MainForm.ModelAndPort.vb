@@ -34,7 +34,7 @@ Partial Public Class MainForm
         Me.Chart1.Series(0).Points.Clear()
         ' The Y maximum is fixed at 40 and does not follow the data.
         Me.Chart1.ChartAreas(0).AxisY.Maximum = 40
-        Dim kk2 As Integer = Chart1.Series(0).Points.AddXY(Now.ToOADate(), 22)
+        Chart1.Series(0).Points.AddXY(Now.ToOADate(), 22)
     End Sub
 
     '負責繪製ListView的Item
@@ -69,19 +69,19 @@ Partial Public Class MainForm
         ' channels fill from the newer tables, padded to 8 digits.
         If version = previous_model Then                                                                                   ' 如果是Old版本
             For i As Integer = 1 To PT_TOTAL_NUM
-                listView1 = New ListViewItem(MyStr_Empty + Format(i, previous_model).PadLeft(7, "0").ToString())
+                listView1 = New ListViewItem(Format(i, "0").PadLeft(7, "0"))
                 ListView_Module.Items.Add(listView1)
-                ListView_Module.Items(i - 1).SubItems.Add(_previousSerialNumbers(i).ToString())                  '秀出 SerialNumber
-                ListView_Module.Items(i - 1).SubItems.Add(_previousStages(_selectedChannel, i).ToString())                    ' 秀出Module 階段資料
+                ListView_Module.Items(i - 1).SubItems.Add(_previousSerialNumbers(i))                  '秀出 SerialNumber
+                ListView_Module.Items(i - 1).SubItems.Add(_previousStages(_selectedChannel, i))                    ' 秀出Module 階段資料
             Next
         ElseIf version = lateset_model Then                                                                                'New版本
             For j As Integer = 1 To LATESET_PT_TOTAL_NUM
-                listView1 = New ListViewItem(MyStr_Empty + Format(j, previous_model).PadLeft(8, "0").ToString())
+                listView1 = New ListViewItem(Format(j, "0").PadLeft(8, "0"))
                 ListView_Module.Items.Add(listView1)
-                ListView_Module.Items(j - 1).SubItems.Add(_latestSerialNumbers(j).ToString())
+                ListView_Module.Items(j - 1).SubItems.Add(_latestSerialNumbers(j))
                 ' The newer table's first index is the channel minus 2, so channel 2 maps to row 0
                 ' of _latestStages.
-                ListView_Module.Items(j - 1).SubItems.Add(_latestStages(_selectedChannel - 2, j).ToString())
+                ListView_Module.Items(j - 1).SubItems.Add(_latestStages(_selectedChannel - 2, j))
             Next
         End If
     End Sub
@@ -136,7 +136,7 @@ Partial Public Class MainForm
                 ComboBox_PortName.Items.Clear()
                 Do Until PortIndex = ArrayComPortsNames.Length                                                                            '迴圈 終止步驟
                     ComPort = ArrayComPortsNames(PortIndex)
-                    ComboBox_PortName.Items.Add(CType(ComPort, String))                                                                 '設定下拉選項到串口欄位
+                    ComboBox_PortName.Items.Add(ComPort)                                                                 '設定下拉選項到串口欄位
                     PortIndex += 1
                 Loop
                 ' With no ports this line throws, so control jumps to the Catch. The info box and
@@ -167,7 +167,7 @@ Partial Public Class MainForm
         Dim PortIndex As Integer = 0                                                                                ' 索引值 顯示第x的串口
         Do Until PortIndex = ArrayComPortsNames.Length                                                              '迴圈 終止步驟
             ComPort = ArrayComPortsNames(PortIndex)
-            ComboBox_PortName.Items.Add(CType(ComPort, String))               '設定下拉選項到串口欄位
+            ComboBox_PortName.Items.Add(ComPort)               '設定下拉選項到串口欄位
             PortIndex += 1
         Loop
         If ComboBox_PortName.Items.Count > 0 Then                        '找到至少一個串口

@@ -14,7 +14,6 @@ Partial Public Class MainForm
     Private Const StepThird As Byte = 3
     Private Const previous_model As Integer = 0
     Private Const lateset_model As Integer = 1
-    Private Const MyStr_Empty As String = ""
     ' Seconds that the time buttons add or take away: single steps stay within MIN_TIME_VALUE to
     ' MAX_TIME_VALUE, fast steps within the _BIG limits.
     Private Const INCREMENT_TIME_SEC As Short = 5
